@@ -5,11 +5,11 @@ Imports Xunit
 Public Class ModuloTests
 
     Private ReadOnly m As New Modulo.Modulo()
+    Private idSesion, accion, user, pwd, rutaCer, rutaKey, pwdKey, pwdPfx, rfc, fecha, uuid, rutaArchivo, token, cuenta, rutaOut, addenda, xml, receptor, total, motivo, sustitucion As String
 
     <Fact>
     Public Sub LaCadenaLlenaCadaCampoPorSuNombreSinDistinguirMayusculas()
         Dim cfdsdk, modoPruebas, guardaArchivo, usarFirmaSat, guardarLog As Boolean
-        Dim idSesion, accion, user, pwd, rutaCer, rutaKey, pwdKey, pwdPfx, rfc, fecha, uuid, rutaArchivo, token, cuenta, rutaOut, addenda, xml, receptor, total, motivo, sustitucion As String
         Dim ack = "x", codigo = "x", descripcion = "x", uuids() As String = Nothing, espera = 5
         m.inicializaVariables("accion=CANCELAR|USER=demo|pwd=a=b|ModoPruebas=1|GuardarLog=True|GuardaArchivo=0|UuidArray=A,B|TiempoEspera=30|RutaArchivo=/tmp/f.xml",
             cfdsdk, idSesion, accion, user, pwd, rutaCer, rutaKey, pwdKey, pwdPfx, rfc, fecha, uuid, rutaArchivo, modoPruebas, ack, codigo, descripcion, uuids, token, cuenta,

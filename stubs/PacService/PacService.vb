@@ -8,7 +8,8 @@
 '   /WSRetencionPruebas, /WSRetencionProd  retention service: TimbrarRetencionTest, TimbrarRetencion
 '   /WS-FI                                 WS-FI: the 13 operations of PrFI.FI_TFD
 ' Stamping at a production address and WS-FI's TimbrarCFD spend one credit; the test ones don't.
-' The answers are written in the SOAP namespace of the request.
+' Each address keeps its own documents, as a PAC's test and production systems do. The answers
+' are written in the SOAP namespace of the request.
 '
 ' Codes: 300 wrong user or password (WS-FI answers a SOAP fault instead), 301 malformed XML,
 ' 302 not a document of that service, 303 no credits left, 304 a PKCS#12 that doesn't open with its
@@ -59,7 +60,7 @@ Public Class Servicio
     End Class
 
     Private Class Documento
-        Public Uuid, Emisor, Receptor, Total, Referencia, Xml, Timbre, Fecha, Sello, Acuse As String
+        Public Ambiente, Uuid, Emisor, Receptor, Total, Referencia, Xml, Timbre, Fecha, Sello, Acuse As String
         Public Cancelado, Recibido As Boolean
     End Class
 
@@ -120,9 +121,9 @@ Public Class Servicio
             Dim ruta = contexto.Request.Url.AbsolutePath
             Dim resultado As XElement
             Select Case ruta
-                Case "/WSCFDI33Pruebas", "/WSCFDI33Prod" : resultado = ServicioCFDI(solicitud, ruta.EndsWith("Prod"))
-                Case "/WSRetencionPruebas", "/WSRetencionProd" : resultado = ServicioRetencion(solicitud, ruta.EndsWith("Prod"))
-                Case "/WS-FI" : resultado = ServicioWSFI(solicitud)
+                Case "/WSCFDI33Pruebas", "/WSCFDI33Prod" : resultado = ServicioCFDI(solicitud, ruta)
+                Case "/WSRetencionPruebas", "/WSRetencionProd" : resultado = ServicioRetencion(solicitud, ruta)
+                Case "/WS-FI" : resultado = ServicioWSFI(solicitud, ruta)
                 Case Else : Throw New FallaSoap("No hay servicio en " & ruta)
             End Select
             Dim ns = solicitud.Name.Namespace
@@ -153,22 +154,22 @@ Public Class Servicio
         Return Nothing
     End Function
 
-    Private Function ServicioCFDI(ByVal s As XElement, ByVal produccion As Boolean) As XElement
+    Private Function ServicioCFDI(ByVal s As XElement, ByVal ruta As String) As XElement
         If Autenticar(P(s, "usuario"), P(s, "password")) Is Nothing Then
             Dim mensaje = "Usuario o contraseña inválidos"
-            If s.Name.LocalName = "CancelarCFDI" Then Return RespuestaCancelacion(Cancelar(Nothing, s, mensaje))
+            If s.Name.LocalName = "CancelarCFDI" Then Return RespuestaCancelacion(Cancelar(ruta, Nothing, s, mensaje))
             Return <r><CodigoRespuesta>300</CodigoRespuesta><MensajeError><%= mensaje %></MensajeError></r>
         End If
         Select Case s.Name.LocalName
             Case "TimbrarCFDI"
                 Dim codigo = 0, mensaje = ""
-                Dim doc = Timbrar(P(s, "usuario"), P(s, "cadenaXML"), P(s, "referencia"), "cfdi:Comprobante", produccion, codigo, mensaje)
+                Dim doc = Timbrar(ruta, P(s, "usuario"), P(s, "cadenaXML"), P(s, "referencia"), "cfdi:Comprobante", ruta.EndsWith("Prod"), codigo, mensaje)
                 Return <r><CodigoRespuesta><%= codigo %></CodigoRespuesta><MensajeError><%= mensaje %></MensajeError>
                            <%= If(doc Is Nothing, Nothing, <XMLResultado><%= doc.Xml %></XMLResultado>) %></r>
             Case "CancelarCFDI"
-                Return RespuestaCancelacion(Cancelar(P(s, "rfcEmisor"), s, Nothing))
+                Return RespuestaCancelacion(Cancelar(ruta, P(s, "rfcEmisor"), s, Nothing))
             Case "ObtenerAcuseCancelacion"
-                Dim doc = Buscar(P(s, "uuid"))
+                Dim doc = Buscar(ruta, P(s, "uuid"))
                 If doc Is Nothing OrElse doc.Acuse Is Nothing Then
                     Return <r><CodigoRespuesta>205</CodigoRespuesta><MensajeError>El UUID no tiene acuse de cancelación</MensajeError></r>
                 End If
@@ -177,18 +178,18 @@ Public Class Servicio
         Throw New FallaSoap("Operación desconocida " & s.Name.LocalName)
     End Function
 
-    Private Function ServicioRetencion(ByVal s As XElement, ByVal produccion As Boolean) As XElement
+    Private Function ServicioRetencion(ByVal s As XElement, ByVal ruta As String) As XElement
         If s.Name.LocalName <> "TimbrarRetencionTest" AndAlso s.Name.LocalName <> "TimbrarRetencion" Then Throw New FallaSoap("Operación desconocida " & s.Name.LocalName)
         If Autenticar(P(s, "usuario"), P(s, "password")) Is Nothing Then
             Return <r><CodigoRespuesta>300</CodigoRespuesta><MensajeError>Usuario o contraseña inválidos</MensajeError></r>
         End If
         Dim codigo = 0, mensaje = ""
-        Dim doc = Timbrar(P(s, "usuario"), P(s, "cadenaXML"), P(s, "referencia"), "retenciones:Retenciones", produccion, codigo, mensaje)
+        Dim doc = Timbrar(ruta, P(s, "usuario"), P(s, "cadenaXML"), P(s, "referencia"), "retenciones:Retenciones", ruta.EndsWith("Prod"), codigo, mensaje)
         If doc Is Nothing Then Return <r><CodigoRespuesta><%= codigo %></CodigoRespuesta><MensajeError><%= mensaje %></MensajeError></r>
         Return <r><XMLResultado><%= doc.Xml %></XMLResultado></r>
     End Function
 
-    Private Function ServicioWSFI(ByVal s As XElement) As XElement
+    Private Function ServicioWSFI(ByVal s As XElement, ByVal ruta As String) As XElement
         Dim usuario = P(s, "usuario")
         Dim cuenta = Autenticar(usuario, If(P(s, "password"), P(s, "passwordActual")))
         If cuenta Is Nothing Then Throw New FallaSoap("Usuario o contraseña inválidos")
@@ -196,11 +197,11 @@ Public Class Servicio
         Dim doc As Documento
         Select Case s.Name.LocalName
             Case "TimbrarCFDIPrueba", "TimbrarCFD"
-                doc = Timbrar(usuario, P(s, "cadenaXML"), P(s, "referencia"), "cfdi:Comprobante", s.Name.LocalName = "TimbrarCFD", codigo, mensaje)
+                doc = Timbrar(ruta, usuario, P(s, "cadenaXML"), P(s, "referencia"), "cfdi:Comprobante", s.Name.LocalName = "TimbrarCFD", codigo, mensaje)
                 If doc Is Nothing Then Return Arreglo(codigo.ToString(), mensaje)
                 Return Arreglo("0", "Comprobante timbrado", doc.Xml, doc.Uuid)
             Case "CancelarCFDI"
-                Dim r = Cancelar(P(s, "RFCEmisor"), s, Nothing)
+                Dim r = Cancelar(ruta, P(s, "RFCEmisor"), s, Nothing)
                 Return Arreglo(New String() {If(r.Exitosa, "0", r.Codigo), r.Mensaje, r.Acuse}.Concat(r.Detalles.Select(Function(d) d.Uuid & "|" & d.Codigo & "|" & d.Mensaje)).ToArray())
             Case "CambiarPassword"
                 cuenta.Password = P(s, "passwordNuevo")
@@ -208,9 +209,9 @@ Public Class Servicio
             Case "ConsultarCreditos"
                 Return Arreglo("0", "", cuenta.Creditos.ToString())
             Case "ConsultarTimbrePorReferencia", "GeneraCBB"
-                doc = documentos.Values.LastOrDefault(Function(d) d.Referencia = P(s, "Referencia") AndAlso String.Equals(d.Emisor, P(s, "RFCEmisor"), StringComparison.OrdinalIgnoreCase))
+                doc = documentos.Values.LastOrDefault(Function(d) d.Ambiente = ruta AndAlso d.Referencia = P(s, "Referencia") AndAlso String.Equals(d.Emisor, P(s, "RFCEmisor"), StringComparison.OrdinalIgnoreCase))
             Case Else
-                doc = Buscar(P(s, "UUID"), P(s, "RFCEmisor"))
+                doc = Buscar(ruta, P(s, "UUID"), P(s, "RFCEmisor"))
         End Select
         If doc Is Nothing Then Return Arreglo("205", "UUID no encontrado")
         Select Case s.Name.LocalName
@@ -236,9 +237,9 @@ Public Class Servicio
         Return <r><%= From v In valores Select <string><%= v %></string> %></r>
     End Function
 
-    Private Function Buscar(ByVal uuid As String, Optional ByVal emisor As String = Nothing) As Documento
+    Private Function Buscar(ByVal ambiente As String, ByVal uuid As String, Optional ByVal emisor As String = Nothing) As Documento
         Dim doc As Documento = Nothing
-        If uuid Is Nothing OrElse Not documentos.TryGetValue(uuid, doc) Then Return Nothing
+        If uuid Is Nothing OrElse Not documentos.TryGetValue(uuid, doc) OrElse doc.Ambiente <> ambiente Then Return Nothing
         If emisor IsNot Nothing AndAlso Not String.Equals(doc.Emisor, emisor, StringComparison.OrdinalIgnoreCase) Then Return Nothing
         Return doc
     End Function
@@ -247,7 +248,7 @@ Public Class Servicio
     ''' Adds a TimbreFiscalDigital with a new UUID and the stamping date to the document's
     ''' Complemento and keeps it. Nothing, with codigo and mensaje, when it is refused.
     ''' </summary>
-    Private Function Timbrar(ByVal usuario As String, ByVal xml As String, ByVal referencia As String, ByVal raizEsperada As String, ByVal gastaCredito As Boolean, ByRef codigo As Integer, ByRef mensaje As String) As Documento
+    Private Function Timbrar(ByVal ambiente As String, ByVal usuario As String, ByVal xml As String, ByVal referencia As String, ByVal raizEsperada As String, ByVal gastaCredito As Boolean, ByRef codigo As Integer, ByRef mensaje As String) As Documento
         Dim cfdi As XDocument
         Try
             cfdi = XDocument.Parse(xml)
@@ -268,7 +269,7 @@ Public Class Servicio
             cuentas(usuario).Creditos -= 1
         End If
 
-        Dim doc As New Documento With {.Uuid = Guid.NewGuid().ToString().ToUpper(), .Fecha = Date.Now.ToString("yyyy-MM-ddTHH:mm:ss"), .Referencia = referencia,
+        Dim doc As New Documento With {.Ambiente = ambiente, .Uuid = Guid.NewGuid().ToString().ToUpper(), .Fecha = Date.Now.ToString("yyyy-MM-ddTHH:mm:ss"), .Referencia = referencia,
             .Emisor = Valor(raiz, "Emisor", "Rfc", "RFCEmisor", "RfcE"), .Receptor = Valor(raiz, "Receptor", "Rfc", "RFCRecep", "RfcR"),
             .Total = Valor(raiz, raiz.Name.LocalName, "Total", "montoTotOperacion", "MontoTotOperacion"), .Sello = Valor(raiz, raiz.Name.LocalName, "Sello")}
         Dim tfd As XNamespace = EspacioTimbre
@@ -312,7 +313,7 @@ Public Class Servicio
     ''' was sent with its password. A request refused as a whole (rechazo, or a PKCS#12 that
     ''' doesn't open) gives each UUID that code and message.
     ''' </summary>
-    Private Function Cancelar(ByVal emisor As String, ByVal s As XElement, ByVal rechazo As String) As Cancelacion
+    Private Function Cancelar(ByVal ambiente As String, ByVal emisor As String, ByVal s As XElement, ByVal rechazo As String) As Cancelacion
         Dim r As New Cancelacion With {.Codigo = "300", .Mensaje = rechazo}
         Dim lista = s.Elements().FirstOrDefault(Function(x) x.HasElements)
         Dim items = If(lista Is Nothing, New XElement() {}, lista.Elements().ToArray())
@@ -336,7 +337,7 @@ Public Class Servicio
         Dim cancelados As New List(Of Documento)
         For Each item In items
             Dim uuid = If(item.HasElements, P(item, "UUID"), item.Value)
-            Dim doc = Buscar(uuid, emisor)
+            Dim doc = Buscar(ambiente, uuid, emisor)
             If doc IsNot Nothing AndAlso item.HasElements Then
                 Dim total = P(item, "Total")
                 If (P(item, "RFCReceptor") IsNot Nothing AndAlso Not String.Equals(P(item, "RFCReceptor"), doc.Receptor, StringComparison.OrdinalIgnoreCase)) OrElse
