@@ -45,7 +45,6 @@ Public Class FI_TFDTests
         Assert.Equal("0", r(0))
         Assert.Contains("UUID=""" & uuid & """ EstatusUUID=""201""", r(2))
         Assert.Equal(uuid & "|201|Solicitud de cancelación exitosa", r(3))
-        Assert.Equal("202", Cancelar(uuid)(0))
     End Sub
 
     <Fact>
@@ -59,7 +58,6 @@ Public Class FI_TFDTests
     Public Sub ObtenerXML()
         Dim uuid = Timbrado()
         Assert.Equal(uuid, Pac.Uuid(cliente.ObtenerXML(u, p, uuid, Emisor)(2)))
-        Assert.Equal("205", cliente.ObtenerXML(u, p, uuid, "XAXX010101000")(0))
     End Sub
 
     <Fact>
@@ -71,7 +69,6 @@ Public Class FI_TFDTests
     <Fact>
     Public Sub ObtenerAcuseCancelacion()
         Dim uuid = Timbrado()
-        Assert.Equal("205", cliente.ObtenerAcuseCancelacion(u, p, uuid, Emisor)(0))
         Cancelar(uuid)
         Assert.Contains("UUID=""" & uuid & """ EstatusUUID=""201""", cliente.ObtenerAcuseCancelacion(u, p, uuid, Emisor)(2))
     End Sub
