@@ -243,6 +243,7 @@ Public Class FI
 
     'Cancela el CFDi
     Public Sub cancelaCFDi()
+        Dim culturaAnterior = Thread.CurrentThread.CurrentCulture
         Try
             Dim lsRuta, cadenaSelloCancelacion As String
             Dim lsCoincidencia As String = ""
@@ -256,7 +257,7 @@ Public Class FI
             Dim culture = New CultureInfo("es-ES")
             ' CancelarFact.Total is filled from a string with the thread culture. Plain es-ES uses
             ' "." as the group separator, so "1160.00" would read as 116000. Setting "." as the
-            ' decimal separator makes it read as 1160. The culture stays on this thread after the
+            ' decimal separator makes it read as 1160. The previous culture is restored when the
             ' method returns.
             culture.NumberFormat.CurrencyDecimalSeparator = "."
             culture.NumberFormat.NumberDecimalSeparator = "."
@@ -267,11 +268,10 @@ Public Class FI
             ' The bundle is written next to the key file. For example, "C:\certs\emisor.key"
             ' becomes "C:\certs\emisor_pfx.pem".
             lsRuta = System.IO.Path.GetDirectoryName(mRutaKey) + "\" + System.IO.Path.GetFileNameWithoutExtension(mRutaKey) + "_pfx.pem"
-            ' resultadoPfx is not tested. The next branch depends only on a file being present at
-            ' lsRuta.
+            ' A bundle left at lsRuta by an earlier call is only read when MakeFile succeeds (0).
             Dim resultadoPfx As Integer = Pfx.MakeFile(lsRuta, mRutaCer, mRutaKey, mPwdKey, "", Pfx.Options.FormatPem)
 
-            If File.Exists(lsRuta) Then
+            If resultadoPfx = 0 AndAlso File.Exists(lsRuta) Then
                 cadenaSelloCancelacion = My.Computer.FileSystem.ReadAllText(lsRuta)
                 ' Removing the PEM armour leaves only the base64 body, line breaks included. That
                 ' body is sent as the certificate argument together with mPwdKey.
@@ -390,6 +390,8 @@ Public Class FI
             mCodigoError = Err.Number
             mDescripcionError = ex.Message
             _log.Write("Error: " & ex.Message, LogMessageType.[Error])
+        Finally
+            Thread.CurrentThread.CurrentCulture = culturaAnterior
         End Try
     End Sub
 
@@ -402,7 +404,7 @@ Public Class FI
             Dim Detalles = ""
             lsRuta = System.IO.Path.GetDirectoryName(mRutaKey) + "\\" + System.IO.Path.GetFileNameWithoutExtension(mRutaKey) + "_pfx.pem"
             resultado = Pfx.MakeFile(lsRuta, mRutaCer, mRutaKey, mPwdKey, "", Pfx.Options.FormatPem)
-            If File.Exists(lsRuta) Then
+            If resultado = 0 AndAlso File.Exists(lsRuta) Then
                 cadenaSelloCancelacion = My.Computer.FileSystem.ReadAllText(lsRuta)
                 cadenaSelloCancelacion = cadenaSelloCancelacion.Replace("-----BEGIN PKCS12-----", "")
                 cadenaSelloCancelacion = cadenaSelloCancelacion.Replace("-----END PKCS12-----", "")
@@ -461,7 +463,7 @@ Public Class FI
             Dim Detalles = ""
             lsRuta = System.IO.Path.GetDirectoryName(mRutaKey) + "\\" + System.IO.Path.GetFileNameWithoutExtension(mRutaKey) + "_pfx.pem"
             resultado = Pfx.MakeFile(lsRuta, mRutaCer, mRutaKey, mPwdKey, "", Pfx.Options.FormatPem)
-            If File.Exists(lsRuta) Then
+            If resultado = 0 AndAlso File.Exists(lsRuta) Then
                 cadenaSelloCancelacion = My.Computer.FileSystem.ReadAllText(lsRuta)
                 cadenaSelloCancelacion = cadenaSelloCancelacion.Replace("-----BEGIN PKCS12-----", "")
                 cadenaSelloCancelacion = cadenaSelloCancelacion.Replace("-----END PKCS12-----", "")
