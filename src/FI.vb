@@ -327,10 +327,10 @@ Public Class FI
                 CancelarFact.Motivo = mMotivoCancelacion
                 CancelarFact.FolioSustitucion = mUuidSustitucion
                 listaCfdis(0) = CancelarFact
-                Dim log1 As String = "CFDI Total=" & Convert.ToString(listaCfdis(0).Total) & Convert.ToChar(13) & Convert.ToChar(10) &
-                "CFDI RFC Receptor=" & listaCfdis(0).RFCReceptor & Convert.ToChar(13) & Convert.ToChar(10) &
-                "CFDI UUID=" & listaCfdis(0).UUID & Convert.ToChar(13) & Convert.ToChar(10) &
-                "CFDI RFC Emisor=" & mRfc & Convert.ToChar(13) & Convert.ToChar(10)
+                Dim log1 As String = "CFDI Total=" & Convert.ToString(listaCfdis(0).Total) & vbCrLf &
+                "CFDI RFC Receptor=" & listaCfdis(0).RFCReceptor & vbCrLf &
+                "CFDI UUID=" & listaCfdis(0).UUID & vbCrLf &
+                "CFDI RFC Emisor=" & mRfc & vbCrLf
                 _log.Write("Datos: " & log1, LogMessageType.Info)
 
                 If mGuardarLog = True Then
@@ -356,13 +356,13 @@ Public Class FI
                         DetallesCancelacion = Resultado.DetallesCancelacion.ToList()
                         ' lResultadoCancelacion held the CFDI text for the log. From here it holds
                         ' a summary built from the response.
-                        lResultadoCancelacion = "<RespuestaPac>" & Convert.ToChar(13) & Convert.ToChar(10) &
-                        "<UUID>" & DetallesCancelacion(0).UUID & "</UUID>" & Convert.ToChar(13) & Convert.ToChar(10) &
-                        "<CodigoResultado>" & DetallesCancelacion(0).CodigoResultado & "</CodigoResultado>" & Convert.ToChar(13) & Convert.ToChar(10) &
-                        "<EsCancelable>" & DetallesCancelacion(0).EsCancelable & "</EsCancelable>" & Convert.ToChar(13) & Convert.ToChar(10) &
-                        "<MensajeResultado>" & DetallesCancelacion(0).MensajeResultado & "</MensajeResultado>" & Convert.ToChar(13) & Convert.ToChar(10) &
-                        "<OperacionExitosa>" & Convert.ToString(Resultado.OperacionExitosa) & "</OperacionExitosa>" & Convert.ToChar(13) & Convert.ToChar(10) &
-                        "<MensajeError>" & Resultado.MensajeError & " " & AcuseObtenido.MensajeError & " " & AcuseObtenido.MensajeErrorDetallado & "</MensajeError>" & Convert.ToChar(13) & Convert.ToChar(10) &
+                        lResultadoCancelacion = "<RespuestaPac>" & vbCrLf &
+                        "<UUID>" & DetallesCancelacion(0).UUID & "</UUID>" & vbCrLf &
+                        "<CodigoResultado>" & DetallesCancelacion(0).CodigoResultado & "</CodigoResultado>" & vbCrLf &
+                        "<EsCancelable>" & DetallesCancelacion(0).EsCancelable & "</EsCancelable>" & vbCrLf &
+                        "<MensajeResultado>" & DetallesCancelacion(0).MensajeResultado & "</MensajeResultado>" & vbCrLf &
+                        "<OperacionExitosa>" & Convert.ToString(Resultado.OperacionExitosa) & "</OperacionExitosa>" & vbCrLf &
+                        "<MensajeError>" & Resultado.MensajeError & " " & AcuseObtenido.MensajeError & " " & AcuseObtenido.MensajeErrorDetallado & "</MensajeError>" & vbCrLf &
                         "</RespuestaPac>"
                         If IsNothing(Acuse) Then
                             mack = lResultadoCancelacion
@@ -371,7 +371,7 @@ Public Class FI
                             ' Ack carries the acknowledgement, a CRLF, then the summary. Only the
                             ' acknowledgement is written to mRutaArchivo, which here is the output
                             ' path.
-                            mack = Acuse & Convert.ToChar(13) & Convert.ToChar(10) & lResultadoCancelacion
+                            mack = Acuse & vbCrLf & lResultadoCancelacion
                             Modulo.ConstruirArchivoTexto(mRutaArchivo, Acuse, mDescripcionError)
                         End If
 
