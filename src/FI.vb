@@ -116,17 +116,15 @@ Public Class FI
     End Sub
 
     Private Sub SoloTimbrar()
-        Dim cadenaSello, response, CadenaPipes, RutaArchivo2 As String
-        Dim longitud As Long
+        Dim cadenaSello, response As String
         cadenaSello = Nothing : response = Nothing
         Try
-            RutaArchivo2 = mRutaArchivo
-            CadenaPipes = Sat.MakePipeStringFromXml(RutaArchivo2)
+            Sat.MakePipeStringFromXml(mRutaArchivo)
 
-            If My.Computer.FileSystem.FileExists(RutaArchivo2) Then cadenaSello = My.Computer.FileSystem.ReadAllText(RutaArchivo2)
+            If My.Computer.FileSystem.FileExists(mRutaArchivo) Then cadenaSello = My.Computer.FileSystem.ReadAllText(mRutaArchivo)
             ' The request label is the file name plus the local time as HH/mm/ss. For example,
             ' "factura1.xml" at 14:05:09 gives "factura1 14/05/09".
-            Dim Idenficador = Path.GetFileNameWithoutExtension(RutaArchivo2) + " " + DateTime.Now.Hour.ToString("D2") + "/" + DateTime.Now.Minute.ToString("D2") + "/" + DateTime.Now.Second.ToString("D2")
+            Dim Idenficador = Path.GetFileNameWithoutExtension(mRutaArchivo) + " " + DateTime.Now.Hour.ToString("D2") + "/" + DateTime.Now.Minute.ToString("D2") + "/" + DateTime.Now.Second.ToString("D2")
 
             ' This turns off the 100-Continue handshake so the body is sent with the headers. The
             ' setting applies to every later connection in the process.
@@ -134,12 +132,11 @@ Public Class FI
             ' InStr returns a 1-based position, or 0 when the text is absent. If the file is
             ' missing, cadenaSello stays Nothing, InStr returns 0, and the document goes to the
             ' CFDI branch.
-            longitud = InStr(cadenaSello, "retenciones:Retenciones")
-            If longitud > 0 Then
+            If InStr(cadenaSello, "retenciones:Retenciones") > 0 Then
                 ' This routine is reached only in test mode, so the retention service uses its
                 ' test URL and the test method.
                 Dim srv = New WSRetencion(mRutaRetTimbrarPruebas)
-                Dim TimbrarRetenciones = New RespuestaRetencion()
+                Dim TimbrarRetenciones As RespuestaRetencion
                 If mModoPruebas = True Then
                     TimbrarRetenciones = srv.TimbrarRetencionTest(mUser, mpwd, cadenaSello, Idenficador)
                 Else
@@ -157,8 +154,7 @@ Public Class FI
                 End If
             Else
                 Dim selectPac = New WSCFDI33(mRutaWebServicePruebas)
-                Dim TimbradoTest = New RespuestaTFD33
-                TimbradoTest = selectPac.TimbrarCFDI(mUser, mpwd, cadenaSello, Idenficador)
+                Dim TimbradoTest = selectPac.TimbrarCFDI(mUser, mpwd, cadenaSello, Idenficador)
                 ' For CFDI the service signals success with a response code of 0. Any other code
                 ' is copied to CodigoError with its message.
                 If TimbradoTest.CodigoRespuesta = 0 Then
@@ -171,7 +167,7 @@ Public Class FI
             End If
             ' The stamped XML is saved before Ack is set. An exception while saving goes to the
             ' catch and leaves Ack without the stamped result.
-            Modulo.GuardarCFDIConAddenda(RutaArchivo2, mRutaArchivoAddenda, response, mDescripcionError)
+            Modulo.GuardarCFDIConAddenda(mRutaArchivo, mRutaArchivoAddenda, response, mDescripcionError)
             MyBase.Finalize()
             If mCFDSDK Then
                 mack = response
@@ -185,23 +181,20 @@ Public Class FI
     End Sub
 
     Private Sub SoloTimbrarProd()
-        Dim cadenaSello, response, CadenaPipes, RutaArchivo2 As String
-        Dim longitud As Long
+        Dim cadenaSello, response As String
         cadenaSello = Nothing : response = Nothing
         Try
-            RutaArchivo2 = mRutaArchivo
-            CadenaPipes = Sat.MakePipeStringFromXml(RutaArchivo2)
+            Sat.MakePipeStringFromXml(mRutaArchivo)
 
-            If My.Computer.FileSystem.FileExists(RutaArchivo2) Then cadenaSello = My.Computer.FileSystem.ReadAllText(RutaArchivo2)
-            Dim Idenficador = Path.GetFileNameWithoutExtension(RutaArchivo2) + " " + DateTime.Now.Hour.ToString("D2") + "/" + DateTime.Now.Minute.ToString("D2") + "/" + DateTime.Now.Second.ToString("D2")
+            If My.Computer.FileSystem.FileExists(mRutaArchivo) Then cadenaSello = My.Computer.FileSystem.ReadAllText(mRutaArchivo)
+            Dim Idenficador = Path.GetFileNameWithoutExtension(mRutaArchivo) + " " + DateTime.Now.Hour.ToString("D2") + "/" + DateTime.Now.Minute.ToString("D2") + "/" + DateTime.Now.Second.ToString("D2")
 
             ServicePointManager.Expect100Continue = False
-            longitud = InStr(cadenaSello, "retenciones:Retenciones")
-            If longitud > 0 Then
+            If InStr(cadenaSello, "retenciones:Retenciones") > 0 Then
                 ' Reached through AsignarAccion only when mModoPruebas is False, so the production
                 ' retention method is used.
                 Dim srv = New WSRetencion(mRutaRetTimbrarProd)
-                Dim TimbrarRetenciones = New RespuestaRetencion()
+                Dim TimbrarRetenciones As RespuestaRetencion
                 If mModoPruebas = True Then
                     TimbrarRetenciones = srv.TimbrarRetencionTest(mUser, mpwd, cadenaSello, Idenficador)
                 Else
@@ -218,8 +211,7 @@ Public Class FI
                 ' The production CFDI client is a separate proxy type whose URL is passed to its
                 ' constructor.
                 Dim selectPac = New WSCFDI33Prod.soapHttpEndpointHttps(mRutaWebServiceProd)
-                Dim TimbradoTest = New WSCFDI33Prod.RespuestaTFD33
-                TimbradoTest = selectPac.TimbrarCFDI(mUser, mpwd, cadenaSello, Idenficador)
+                Dim TimbradoTest = selectPac.TimbrarCFDI(mUser, mpwd, cadenaSello, Idenficador)
                 If TimbradoTest.CodigoRespuesta = 0 Then
                     response = TimbradoTest.XMLResultado
                 Else
@@ -228,7 +220,7 @@ Public Class FI
                     Exit Sub
                 End If
             End If
-            Modulo.GuardarCFDIConAddenda(RutaArchivo2, mRutaArchivoAddenda, response, mDescripcionError)
+            Modulo.GuardarCFDIConAddenda(mRutaArchivo, mRutaArchivoAddenda, response, mDescripcionError)
             MyBase.Finalize()
             If mCFDSDK Then
                 mack = response
