@@ -330,21 +330,17 @@ Public Class FI
                     Modulo.ConstruirArchivoTexto(lsRutaLog, log1, "")
                 End If
 
-                Dim DetallesCancelacion = New List(Of WSCFDI33Timbrado.DetalleCancelacion)
-                Dim listaCancelar = New List(Of String)
+                Dim DetallesCancelacion As List(Of WSCFDI33Timbrado.DetalleCancelacion)
                 _log.Write("Inicia cancelación: ", LogMessageType.Info)
-                Dim Resultado As WSCFDI33Timbrado.RespuestaCancelacion
-                Resultado = client.CancelarCFDI(mUser, mpwd, mRfc, listaCfdis, cadenaSelloCancelacion, mPwdKey)
+                Dim Resultado As WSCFDI33Timbrado.RespuestaCancelacion = client.CancelarCFDI(mUser, mpwd, mRfc, listaCfdis, cadenaSelloCancelacion, mPwdKey)
                 _log.Write("Respuesta: " & Resultado.MensajeError, LogMessageType.Info)
                 If Resultado.DetallesCancelacion IsNot Nothing Then
                     ' Only the first detail entry is read, which matches the single UUID sent. The
                     ' acknowledgement is requested with a separate call once the service returns a
                     ' result message.
                     If Resultado.DetallesCancelacion(0).MensajeResultado <> "" Then
-                        Dim Acuse As String = ""
-                        Dim AcuseObtenido As WSCFDI33Timbrado.RespuestaTFD33
-                        AcuseObtenido = client.ObtenerAcuseCancelacion(mUser, mpwd, mUuid)
-                        Acuse = AcuseObtenido.XMLResultado
+                        Dim AcuseObtenido As WSCFDI33Timbrado.RespuestaTFD33 = client.ObtenerAcuseCancelacion(mUser, mpwd, mUuid)
+                        Dim Acuse As String = AcuseObtenido.XMLResultado
                         DetallesCancelacion = Resultado.DetallesCancelacion.ToList()
                         ' lResultadoCancelacion held the CFDI text for the log. From here it holds
                         ' a summary built from the response.
@@ -404,11 +400,8 @@ Public Class FI
                 ' This variant uses the test CFDI endpoint and sends the UUID as a plain string
                 ' list.
                 Dim client = New WSCFDI33(mRutaWebServicePruebas)
-                Dim CancelarFact = New RespuestaCancelacion()
-                Dim DetallesCancelacion = New List(Of DetalleCancelacion)
-                Dim listaCancelar = New List(Of String)
-                listaCancelar.Add(mUuid)
-                CancelarFact = client.CancelarCFDI(mUser, mpwd, mRfc, listaCancelar.ToArray, cadenaSelloCancelacion, mPwdKey)
+                Dim DetallesCancelacion As List(Of DetalleCancelacion)
+                Dim CancelarFact = client.CancelarCFDI(mUser, mpwd, mRfc, New String() {mUuid}, cadenaSelloCancelacion, mPwdKey)
 
                 If CancelarFact.OperacionExitosa = True Then
                     DetallesCancelacion = CancelarFact.DetallesCancelacion.ToList()
@@ -462,11 +455,8 @@ Public Class FI
 
                 ' This variant uses the production endpoint with the same list-of-UUID request.
                 Dim client = New WSCFDI33Prod.soapHttpEndpointHttps(mRutaWebServiceProd)
-                Dim CancelarFact = New WSCFDI33Prod.RespuestaCancelacion()
-                Dim DetallesCancelacion = New List(Of WSCFDI33Prod.DetalleCancelacion)
-                Dim listaCancelar = New List(Of String)
-                listaCancelar.Add(mUuid)
-                CancelarFact = client.CancelarCFDI(mUser, mpwd, mRfc, listaCancelar.ToArray, cadenaSelloCancelacion, mPwdKey)
+                Dim DetallesCancelacion As List(Of WSCFDI33Prod.DetalleCancelacion)
+                Dim CancelarFact = client.CancelarCFDI(mUser, mpwd, mRfc, New String() {mUuid}, cadenaSelloCancelacion, mPwdKey)
 
                 If CancelarFact.OperacionExitosa = True Then
                     DetallesCancelacion = CancelarFact.DetallesCancelacion.ToList()
