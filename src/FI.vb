@@ -124,7 +124,7 @@ Public Class FI
             If My.Computer.FileSystem.FileExists(mRutaArchivo) Then cadenaSello = My.Computer.FileSystem.ReadAllText(mRutaArchivo)
             ' The request label is the file name plus the local time as HH/mm/ss. For example,
             ' "factura1.xml" at 14:05:09 gives "factura1 14/05/09".
-            Dim Idenficador = Path.GetFileNameWithoutExtension(mRutaArchivo) + " " + DateTime.Now.Hour.ToString("D2") + "/" + DateTime.Now.Minute.ToString("D2") + "/" + DateTime.Now.Second.ToString("D2")
+            Dim Identificador = Path.GetFileNameWithoutExtension(mRutaArchivo) + " " + DateTime.Now.Hour.ToString("D2") + "/" + DateTime.Now.Minute.ToString("D2") + "/" + DateTime.Now.Second.ToString("D2")
 
             ' This turns off the 100-Continue handshake so the body is sent with the headers. The
             ' setting applies to every later connection in the process.
@@ -138,9 +138,9 @@ Public Class FI
                 Dim srv = New WSRetencion(mRutaRetTimbrarPruebas)
                 Dim TimbrarRetenciones As RespuestaRetencion
                 If mModoPruebas = True Then
-                    TimbrarRetenciones = srv.TimbrarRetencionTest(mUser, mpwd, cadenaSello, Idenficador)
+                    TimbrarRetenciones = srv.TimbrarRetencionTest(mUser, mpwd, cadenaSello, Identificador)
                 Else
-                    TimbrarRetenciones = srv.TimbrarRetencion(mUser, mpwd, cadenaSello, Idenficador)
+                    TimbrarRetenciones = srv.TimbrarRetencion(mUser, mpwd, cadenaSello, Identificador)
                 End If
                 ' A retention counts as stamped only when there is no response code and the
                 ' service returned XML. Otherwise the code and message go to the caller, and Ack
@@ -154,7 +154,7 @@ Public Class FI
                 End If
             Else
                 Dim selectPac = New WSCFDI33(mRutaWebServicePruebas)
-                Dim TimbradoTest = selectPac.TimbrarCFDI(mUser, mpwd, cadenaSello, Idenficador)
+                Dim TimbradoTest = selectPac.TimbrarCFDI(mUser, mpwd, cadenaSello, Identificador)
                 ' For CFDI the service signals success with a response code of 0. Any other code
                 ' is copied to CodigoError with its message.
                 If TimbradoTest.CodigoRespuesta = 0 Then
@@ -187,7 +187,7 @@ Public Class FI
             Sat.MakePipeStringFromXml(mRutaArchivo)
 
             If My.Computer.FileSystem.FileExists(mRutaArchivo) Then cadenaSello = My.Computer.FileSystem.ReadAllText(mRutaArchivo)
-            Dim Idenficador = Path.GetFileNameWithoutExtension(mRutaArchivo) + " " + DateTime.Now.Hour.ToString("D2") + "/" + DateTime.Now.Minute.ToString("D2") + "/" + DateTime.Now.Second.ToString("D2")
+            Dim Identificador = Path.GetFileNameWithoutExtension(mRutaArchivo) + " " + DateTime.Now.Hour.ToString("D2") + "/" + DateTime.Now.Minute.ToString("D2") + "/" + DateTime.Now.Second.ToString("D2")
 
             ServicePointManager.Expect100Continue = False
             If InStr(cadenaSello, "retenciones:Retenciones") > 0 Then
@@ -196,9 +196,9 @@ Public Class FI
                 Dim srv = New WSRetencion(mRutaRetTimbrarProd)
                 Dim TimbrarRetenciones As RespuestaRetencion
                 If mModoPruebas = True Then
-                    TimbrarRetenciones = srv.TimbrarRetencionTest(mUser, mpwd, cadenaSello, Idenficador)
+                    TimbrarRetenciones = srv.TimbrarRetencionTest(mUser, mpwd, cadenaSello, Identificador)
                 Else
-                    TimbrarRetenciones = srv.TimbrarRetencion(mUser, mpwd, cadenaSello, Idenficador)
+                    TimbrarRetenciones = srv.TimbrarRetencion(mUser, mpwd, cadenaSello, Identificador)
                 End If
                 If TimbrarRetenciones.CodigoRespuesta = Nothing And TimbrarRetenciones.XMLResultado <> Nothing Then
                     response = TimbrarRetenciones.XMLResultado
@@ -211,12 +211,12 @@ Public Class FI
                 ' The production CFDI client is a separate proxy type whose URL is passed to its
                 ' constructor.
                 Dim selectPac = New WSCFDI33Prod.soapHttpEndpointHttps(mRutaWebServiceProd)
-                Dim TimbradoTest = selectPac.TimbrarCFDI(mUser, mpwd, cadenaSello, Idenficador)
-                If TimbradoTest.CodigoRespuesta = 0 Then
-                    response = TimbradoTest.XMLResultado
+                Dim TimbradoProd = selectPac.TimbrarCFDI(mUser, mpwd, cadenaSello, Identificador)
+                If TimbradoProd.CodigoRespuesta = 0 Then
+                    response = TimbradoProd.XMLResultado
                 Else
-                    mCodigoError = TimbradoTest.CodigoRespuesta
-                    mDescripcionError = TimbradoTest.MensajeError
+                    mCodigoError = TimbradoProd.CodigoRespuesta
+                    mDescripcionError = TimbradoProd.MensajeError
                     Exit Sub
                 End If
             End If
@@ -319,15 +319,15 @@ Public Class FI
                 CancelarFact.Motivo = mMotivoCancelacion
                 CancelarFact.FolioSustitucion = mUuidSustitucion
                 listaCfdis(0) = CancelarFact
-                Dim log1 As String = "CFDI Total=" & Convert.ToString(listaCfdis(0).Total) & vbCrLf &
+                Dim lsDatosEnviados As String = "CFDI Total=" & Convert.ToString(listaCfdis(0).Total) & vbCrLf &
                 "CFDI RFC Receptor=" & listaCfdis(0).RFCReceptor & vbCrLf &
                 "CFDI UUID=" & listaCfdis(0).UUID & vbCrLf &
                 "CFDI RFC Emisor=" & mRfc & vbCrLf
-                _log.Write("Datos: " & log1, LogMessageType.Info)
+                _log.Write("Datos: " & lsDatosEnviados, LogMessageType.Info)
 
                 If mGuardarLog = True Then
                     Dim lsRutaLog = System.Windows.Forms.Application.StartupPath & "\log_DatosEnviados.txt"
-                    Modulo.ConstruirArchivoTexto(lsRutaLog, log1, "")
+                    Modulo.ConstruirArchivoTexto(lsRutaLog, lsDatosEnviados, "")
                 End If
 
                 Dim DetallesCancelacion As List(Of WSCFDI33Timbrado.DetalleCancelacion)
